@@ -26,7 +26,7 @@ Public Class Form1
         cust = Nothing
 
         Selected = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ScreenOverlay", "Colour", Nothing)
-        DlgColor.Color = Color.FromArgb(CInt(Selected))
+        DlgColor.Color = Color.FromArgb(Integer.Parse(Selected))
         ' 4 is used when nothing is stored; the slider accepts only 1 to 10.
         TSlider.Value = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ScreenOverlay\", "Opacity", 4)
 
