@@ -27,7 +27,7 @@ Partial Class Form1
         Me.Button2 = New System.Windows.Forms.Button()
         Me.TSlider = New System.Windows.Forms.TrackBar()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.lblRun = New System.Windows.Forms.CheckBox()
+        Me.chkRun = New System.Windows.Forms.CheckBox()
         Me.lblTrial = New System.Windows.Forms.Label()
         Me.TTimer = New System.Windows.Forms.Timer(Me.components)
         CType(Me.TSlider, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -64,17 +64,17 @@ Partial Class Form1
         Me.Label1.TabIndex = 3
         Me.Label1.Text = "Opacity:"
         '
-        'lblRun
+        'chkRun
         '
-        Me.lblRun.AutoSize = True
-        Me.lblRun.Font = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblRun.Location = New System.Drawing.Point(17, 118)
-        Me.lblRun.Name = "lblRun"
-        Me.lblRun.Size = New System.Drawing.Size(181, 17)
-        Me.lblRun.TabIndex = 4
-        Me.lblRun.Text = "Run on logon and minimize"
-        Me.lblRun.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
-        Me.lblRun.UseVisualStyleBackColor = True
+        Me.chkRun.AutoSize = True
+        Me.chkRun.Font = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkRun.Location = New System.Drawing.Point(17, 118)
+        Me.chkRun.Name = "chkRun"
+        Me.chkRun.Size = New System.Drawing.Size(181, 17)
+        Me.chkRun.TabIndex = 4
+        Me.chkRun.Text = "Run on logon and minimize"
+        Me.chkRun.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.chkRun.UseVisualStyleBackColor = True
         '
         'lblTrial
         '
@@ -96,7 +96,7 @@ Partial Class Form1
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(325, 156)
         Me.Controls.Add(Me.lblTrial)
-        Me.Controls.Add(Me.lblRun)
+        Me.Controls.Add(Me.chkRun)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.TSlider)
         Me.Controls.Add(Me.Button2)
@@ -114,7 +114,7 @@ Partial Class Form1
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents TSlider As System.Windows.Forms.TrackBar
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents lblRun As System.Windows.Forms.CheckBox
+    Friend WithEvents chkRun As System.Windows.Forms.CheckBox
     Friend WithEvents lblTrial As System.Windows.Forms.Label
     Friend WithEvents TTimer As System.Windows.Forms.Timer
 

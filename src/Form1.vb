@@ -32,11 +32,11 @@ Public Class Form1
 
         ' A missing value and the empty string written on uncheck both count as autostart off.
         If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run\", "ScreenOverlay", Nothing) = "" Then
-            lblRun.Checked = False
+            chkRun.Checked = False
         Else
-            ' Setting this raises lblRun_CheckedChanged, which rewrites the Run entry with the
+            ' Setting this raises chkRun_CheckedChanged, which rewrites the Run entry with the
             ' current executable path.
-            lblRun.Checked = True
+            chkRun.Checked = True
             Me.WindowState = FormWindowState.Minimized
         End If
 
@@ -46,8 +46,8 @@ Public Class Form1
 
     End Sub
 
-    Private Sub lblRun_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblRun.CheckedChanged
-        If lblRun.Checked = True Then
+    Private Sub chkRun_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkRun.CheckedChanged
+        If chkRun.Checked = True Then
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", "ScreenOverlay", Application.ExecutablePath)
         Else
             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", "ScreenOverlay", "")

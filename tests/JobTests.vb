@@ -134,14 +134,14 @@ Public Class JobTests
     <Fact> Sub RunOnLogonWritesTheEntryAndAStoredOneMinimizes()
         OnUi(Sub()
                  Start()
-                 Assert.False(Forms.Form1.lblRun.Checked)
-                 Forms.Form1.lblRun.Checked = True
+                 Assert.False(Forms.Form1.chkRun.Checked)
+                 Forms.Form1.chkRun.Checked = True
                  Assert.Equal(Application.ExecutablePath, Registry.GetValue(RunKey, "ScreenOverlay", Nothing))
-                 Forms.Form1.lblRun.Checked = False
+                 Forms.Form1.chkRun.Checked = False
                  Assert.Equal("", Registry.GetValue(RunKey, "ScreenOverlay", Nothing))
 
                  Start(runEntry:="an older path")
-                 Assert.True(Forms.Form1.lblRun.Checked)
+                 Assert.True(Forms.Form1.chkRun.Checked)
                  Assert.Equal(Application.ExecutablePath, Registry.GetValue(RunKey, "ScreenOverlay", Nothing))
                  Assert.True(Pumped(Function() Forms.Form1.WindowState = FormWindowState.Minimized))
              End Sub)
