@@ -21,10 +21,7 @@ Public Class Form1
         ' setting at its default and loading continues.
         On Error Resume Next
 
-        Dim Selected As String, cust As Color
-        Selected = ""
-        cust = Nothing
-
+        Dim Selected As String
         Selected = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ScreenOverlay", "Colour", Nothing)
         DlgColor.Color = Color.FromArgb(Integer.Parse(Selected))
         ' 4 is used when nothing is stored; the slider accepts only 1 to 10.
