@@ -14,7 +14,6 @@ Public Class Form2
         SetWindowLong(Me.Handle, GWL_EXSTYLE, winStyle Or WS_EX_TRANSPARENT)
 
         With Me
-            .BackColor = Me.BackColor
             .TransparencyKey = Me.BackColor
             .FormBorderStyle = Windows.Forms.FormBorderStyle.None
             .ShowInTaskbar = False
