@@ -26,7 +26,7 @@ Public Class Form2
             .TopMost = True
 
             Me.PictureBox1.BackColor = Form1.DlgColor.Color
-            Me.PictureBox1.Size = New Point(Me.Width, Me.Height)
+            Me.PictureBox1.Size = Me.Size
         End With
         ' Changing border style or taskbar display can recreate the window handle and drop the
         ' click-through style, so it is set again here.
